@@ -120,6 +120,67 @@ Partial Public Class FormEs01
     End Sub 'ImpostaMatrici
 
     ''' <summary>
+    ''' New sides and a new exercise of CasoEsercizio; the mixed sets pick one of theirs at random.
+    ''' Then the answer box is emptied for a fresh answer and the rectangle is drawn.
+    ''' </summary>
+    Private Sub GeneraEsercizio()
+        ' Corner A lies 5 squares in and 6 down, clear of the 1 cm bar. The sides, in mm, leave 3
+        ' squares at the far edges for the letters, and stay under 10 cm so that every answer
+        ' fits the 5 characters of TextBoxNumero.
+        PuntoIniziale = New Point(5, 6)
+        Dim MassimoBase As Integer = Math.Min(99, PictureBox1.Width \ LatoMinimo - PuntoIniziale.X - 3)
+        Dim MassimoAltezza As Integer = Math.Min(99, 80 - PuntoIniziale.Y - 3)
+
+        If NumeriDecimaliToolStripMenuItem.Checked Then
+            Base = MioRandom.Next(10, MassimoBase + 1) / 10D
+            Altezza = MioRandom.Next(10, MassimoAltezza + 1) / 10D
+        Else
+            Base = MioRandom.Next(1, MassimoBase \ 10 + 1)
+            Altezza = MioRandom.Next(1, MassimoAltezza \ 10 + 1)
+        End If
+
+        Perimetro = 2 * (Base + Altezza)
+        Area = Base * Altezza
+
+        Dim Esercizio As Integer = CasoEsercizio
+        Select Case CasoEsercizio
+            Case 4
+                Esercizio = MioRandom.Next(1, 4)
+            Case 8
+                Esercizio = MioRandom.Next(5, 8)
+            Case 9
+                Esercizio = If(MioRandom.Next(2) = 0, 1, 5)
+            Case 10
+                Esercizio = {1, 2, 3, 5, 6, 7}(MioRandom.Next(6))
+        End Select
+
+        Select Case Esercizio
+            Case 1
+                Es1()
+            Case 2
+                Es2()
+            Case 3
+                Es3()
+            Case 5
+                Es5()
+            Case 6
+                Es6()
+            Case 7
+                Es7()
+        End Select
+
+        TextBoxNumero.Text = ""
+        TextBoxNumero.ReadOnly = False
+        PulsanteConferma.Enabled = True
+        PulsanteAvanti.Enabled = False
+        TextBoxNumero.Focus()
+
+        Avviato = True
+        PictureBox1.Invalidate()
+
+    End Sub 'GeneraEsercizio
+
+    ''' <summary>
     ''' Find the perimeter from base and height. Each EsN writes the given data to the current row
     ''' of ArchivioPerStampa and sets Risultato, Label2 and StrReport for the value to find.
     ''' </summary>
@@ -714,6 +775,15 @@ Partial Public Class FormEs01
         gfx1.DrawString("1 cm", ff, Brushes.Black, LatoMinimo * 13, LatoMinimo * 2 - 14)
 
     End Sub 'PictureBox1_Paint
+
+    ''' <summary>
+    ''' Under Mono the window manager maximizes the window after Shown, so the graph paper is drawn
+    ''' again for the picture's new size.
+    ''' </summary>
+    Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.Resize
+        If Avviato Then Sfondo()
+
+    End Sub 'PictureBox1_Resize
 
     ''' <summary>
     ''' Only the background is redrawn; the current exercise and its answer stay.
