@@ -22,22 +22,13 @@ Namespace FengariSystem.Windows.Forms
         Public Property ReferenceWidth As Integer
         Public Property SaveTargetBounds As Boolean
 
-        Private WithEvents Bersaglio As Form
+        Public WithEvents Target As Form
         Private DimensioneDisegnata As Size
         Private ReadOnly Disegno As New Dictionary(Of Control, (Limiti As Rectangle, Carattere As Font))
 
         Public Sub New(ByVal Contenitore As IContainer)
             Contenitore.Add(Me)
         End Sub
-
-        Public Property Target As Form
-            Get
-                Return Bersaglio
-            End Get
-            Set(ByVal value As Form)
-                Bersaglio = value
-            End Set
-        End Property
 
         Public Sub SetExtendedBackground(ByVal Controllo As Control, ByVal Proprieta As ExtendedBackgroundProperties)
             If Proprieta.ImageLayoutStyle = ImageLayoutStyles.Zoom Then Controllo.BackgroundImageLayout = ImageLayout.Zoom
@@ -50,8 +41,8 @@ Namespace FengariSystem.Windows.Forms
         ''' The target's client size and its controls' bounds and fonts, as designed.
         ''' </summary>
         Public Sub EndInit() Implements ISupportInitialize.EndInit
-            DimensioneDisegnata = Bersaglio.ClientSize
-            For Each Controllo As Control In Bersaglio.Controls
+            DimensioneDisegnata = Target.ClientSize
+            For Each Controllo As Control In Target.Controls
                 If Controllo.Dock = DockStyle.None Then Disegno(Controllo) = (Controllo.Bounds, Controllo.Font)
             Next Controllo
         End Sub
@@ -60,11 +51,11 @@ Namespace FengariSystem.Windows.Forms
         ''' Bounds follow the ratio of the current client size to the designed one, fonts the
         ''' smaller of the two ratios.
         ''' </summary>
-        Private Sub Bersaglio_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Bersaglio.Resize
-            If Bersaglio.ClientSize.Width = 0 OrElse Bersaglio.ClientSize.Height = 0 Then Exit Sub
+        Private Sub Target_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Target.Resize
+            If Target.ClientSize.Width = 0 OrElse Target.ClientSize.Height = 0 Then Exit Sub
 
-            Dim RapportoX As Single = Bersaglio.ClientSize.Width / DimensioneDisegnata.Width
-            Dim RapportoY As Single = Bersaglio.ClientSize.Height / DimensioneDisegnata.Height
+            Dim RapportoX As Single = Target.ClientSize.Width / DimensioneDisegnata.Width
+            Dim RapportoY As Single = Target.ClientSize.Height / DimensioneDisegnata.Height
 
             For Each Voce In Disegno
                 Dim Limiti As Rectangle = Voce.Value.Limiti
