@@ -8,6 +8,7 @@ Public Class ctrlEsattiErratiVerticale
     Private ReadOnly LabelNumeroEsatti As New Label With {.Name = "LabelNumeroEsatti", .Text = "0"}
     Private ReadOnly LabelErrati As New Label With {.Name = "LabelErrati", .Text = "Errati"}
     Private ReadOnly LabelNumeroErrati As New Label With {.Name = "LabelNumeroErrati", .Text = "0"}
+    Private ReadOnly Etichette As Label() = {LabelEsatti, LabelNumeroEsatti, LabelErrati, LabelNumeroErrati}
 
     Private Esatti, Errati As Integer
     Private Colore As Color = Color.Black
@@ -21,7 +22,7 @@ Public Class ctrlEsattiErratiVerticale
     Public Sub New()
         Dim Tabella As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 1, .RowCount = 4, .BackColor = Color.Transparent}
 
-        For Each Etichetta As Label In {LabelEsatti, LabelNumeroEsatti, LabelErrati, LabelNumeroErrati}
+        For Each Etichetta As Label In Etichette
             Etichetta.Dock = DockStyle.Fill
             Etichetta.TextAlign = ContentAlignment.MiddleCenter
             Etichetta.BackColor = Color.Transparent
@@ -85,7 +86,7 @@ Public Class ctrlEsattiErratiVerticale
     End Sub 'Errato
 
     Private Sub ApplicaEtichette()
-        For Each Etichetta As Label In {LabelEsatti, LabelNumeroEsatti, LabelErrati, LabelNumeroErrati}
+        For Each Etichetta As Label In Etichette
             Etichetta.ForeColor = Colore
             Etichetta.Font = New Font("Verdana", Dimensione, FontStyle.Bold)
         Next Etichetta
