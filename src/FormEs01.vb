@@ -3,8 +3,9 @@ Imports LibBririvex
 
 Partial Public Class FormEs01
     ''' <summary>
-    ''' One row per confirmed attempt, rows 0 to 100. Columns 0 and 1 hold the given data, column 2
-    ''' the answer as typed, and column 3 "Errato" for wrong answers.
+    ''' One row per confirmed attempt, rows 0 to 100 at first, 100 more whenever they are used up.
+    ''' Columns 0 and 1 hold the given data, column 2 the answer as typed, and column 3 "Errato"
+    ''' for wrong answers.
     ''' </summary>
     Dim ArchivioPerStampa(100, 3) As String
     ''' <summary>
@@ -432,7 +433,7 @@ Partial Public Class FormEs01
 
             End If
 
-            If Altezza = CInt(Altezza) Then
+            If Base = CInt(Base) Then
                 Label1.Text &= SBase & SoloBase & vbCrLf
                 ArchivioPerStampa(QuantiEserciziCompletati, 1) = SBase & SoloBase
 
@@ -528,8 +529,7 @@ Partial Public Class FormEs01
         Dim Titolo As String
 
 
-        ' Any error while building the table is swallowed. Column sizing and saving below still
-        ' run on whatever was written.
+        ' An error while building the table is shown, and nothing is sized or saved.
         Try
 
             If SePdf Then
@@ -559,6 +559,8 @@ Partial Public Class FormEs01
 
         Catch ex As Exception
 
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Azione annullata")
+            Exit Sub
         End Try
 
         clsOO_Testo.DimensionaAutomaticamenteColonne()
@@ -608,8 +610,9 @@ Partial Public Class FormEs01
         ' more until the next exercise.
         If TextBoxNumero.ReadOnly Then Exit Sub
 
-        ' An empty answer only returns focus and records nothing.
-        If TextBoxNumero.Text = "" Then
+        ' An empty answer, or one that is no number such as a lone comma, only returns focus and
+        ' records nothing.
+        If Not IsNumeric(TextBoxNumero.Text.Replace(".", ",")) Then
             TextBoxNumero.Focus()
 
             Exit Sub
@@ -618,6 +621,14 @@ Partial Public Class FormEs01
         ' CDec reads the current culture, so a typed period is turned into a comma. It then parses
         ' the same as a comma does on cultures whose decimal separator is the comma.
         TextBoxNumero.Text = TextBoxNumero.Text.Replace(".", ",")
+
+        ' The archive grows before its last row is taken, so that the next row always stands.
+        ' Array.Copy keeps each row in place, since the rows lie one after another.
+        If QuantiEserciziCompletati = ArchivioPerStampa.GetUpperBound(0) Then
+            Dim ArchivioIngrandito(QuantiEserciziCompletati + 100, 3) As String
+            Array.Copy(ArchivioPerStampa, ArchivioIngrandito, ArchivioPerStampa.Length)
+            ArchivioPerStampa = ArchivioIngrandito
+        End If
 
         ' The answer line is stored before the check, so wrong attempts are kept for the printout
         ' too. Every confirm, right or wrong, moves on to the next row.
@@ -637,6 +648,9 @@ Partial Public Class FormEs01
             ' Column 3 is set only for wrong answers. For right ones it stays Nothing and prints
             ' as an empty cell.
             ArchivioPerStampa(QuantiEserciziCompletati, 3) = "Errato"
+            ' The retry's row repeats the given data.
+            ArchivioPerStampa(QuantiEserciziCompletati + 1, 0) = ArchivioPerStampa(QuantiEserciziCompletati, 0)
+            ArchivioPerStampa(QuantiEserciziCompletati + 1, 1) = ArchivioPerStampa(QuantiEserciziCompletati, 1)
             SuonoNo()
             CtrlEsattiErratiVerticale1.Errato()
 
@@ -719,21 +733,28 @@ Partial Public Class FormEs01
             For indXs As Integer = 0 To PictureBox1.Width Step LatoMinimo
                 If ContaColonne Mod 10 = 0 Then
                     'rosso
-                    draw.DrawLine(VariaRed, indXs, 0, indXs, PictureBox1.Width)
+                    draw.DrawLine(VariaRed, indXs, 0, indXs, PictureBox1.Height)
                 ElseIf ContaColonne Mod 5 = 0 Then
                     'navy
-                    draw.DrawLine(VariaNavy, indXs, 0, indXs, PictureBox1.Width)
+                    draw.DrawLine(VariaNavy, indXs, 0, indXs, PictureBox1.Height)
                 Else
                     'lightslategray
-                    draw.DrawLine(VariaLightSlateGray, indXs, 0, indXs, PictureBox1.Width)
+                    draw.DrawLine(VariaLightSlateGray, indXs, 0, indXs, PictureBox1.Height)
                 End If
 
                 ContaColonne += 1
             Next indXs
+            VariaRed.Dispose()
+            VariaLightSlateGray.Dispose()
+            VariaNavy.Dispose()
         End If
+        draw.Dispose()
 
 
+        ' The bitmap that the new one replaces is released once it is off the picture.
+        Dim SfondoPrecedente As Image = PictureBox1.Image
         PictureBox1.Image = bmap
+        SfondoPrecedente?.Dispose()
 
     End Sub 'Sfondo
 
@@ -773,6 +794,8 @@ Partial Public Class FormEs01
         gfx1.DrawLine(VariaNera, LatoMinimo * 2, LatoMinimo * 2 - 5, LatoMinimo * 2, LatoMinimo * 2 + 5)
         gfx1.DrawLine(VariaNera, LatoMinimo * 12, LatoMinimo * 2 - 5, LatoMinimo * 12, LatoMinimo * 2 + 5)
         gfx1.DrawString("1 cm", ff, Brushes.Black, LatoMinimo * 13, LatoMinimo * 2 - 14)
+        VariaNera.Dispose()
+        ff.Dispose()
 
     End Sub 'PictureBox1_Paint
 

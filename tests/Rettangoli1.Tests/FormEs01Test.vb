@@ -35,7 +35,10 @@ Public Class FormEs01Test
         Using Form = ApriForm()
             ScegliEsercizio(Form, "TrovaIlPerimetroToolStripMenuItem")
 
-            Rispondi(Form, "")
+            ' An empty answer, a lone separator or two count for nothing.
+            For Each Vuota As String In {"", ",", ".."}
+                Rispondi(Form, Vuota)
+            Next Vuota
             Assert.Equal({"0", "0"}, {Esatti(Form), Errati(Form)})
 
             Rispondi(Form, (Soluzione(Form) + 1).ToString)
@@ -52,6 +55,12 @@ Public Class FormEs01Test
             Assert.False(Form.TextBoxNumero.ReadOnly)
             Assert.True(Form.PulsanteConferma.Enabled)
             Assert.False(Form.PulsanteAvanti.Enabled)
+
+            ' More confirms than the 101 rows that the sheet's archive starts with.
+            For Volta As Integer = 1 To 100
+                Rispondi(Form, (Soluzione(Form) + 1).ToString)
+            Next Volta
+            Assert.Equal("101", Errati(Form))
         End Using
     End Sub
 
@@ -132,13 +141,13 @@ Public Class FormEs01Test
             ScegliEsercizio(Form, "TrovaIlPerimetroToolStripMenuItem")
             Dim Righe As New List(Of String)
 
-            ' Two right answers, then a wrong one.
-            For Volta As Integer = 1 To 3
+            ' Two right answers, then a wrong one and its retry, with the same given data.
+            For Volta As Integer = 1 To 4
                 Dim Valori = Dati(Form)
                 Dim Risposta As String = (Soluzione(Form) + If(Volta = 3, 1, 0)).ToString
                 Righe.Add($"AB = cm {Valori("AB")} BC = cm {Valori("BC")} 2p = cm {Risposta}" & If(Volta = 3, " Errato", ""))
                 Rispondi(Form, Risposta)
-                Form.PulsanteAvanti.PerformClick()
+                If Volta <> 3 Then Form.PulsanteAvanti.PerformClick()
             Next Volta
 
             Form.SalvaPDFToolStripMenuItem.PerformClick()
