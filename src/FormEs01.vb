@@ -599,7 +599,7 @@ Partial Public Class FormEs01
     Private Sub TextBoxNumero_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxNumero.KeyPress
         ' testo tutti i tasti premuti
 
-        If Not (IsNumeric(e.KeyChar)) And Not (Asc(e.KeyChar) = 8) And Not (Asc(e.KeyChar) = Keys.Cancel) And Not (Asc(e.KeyChar) = 13) And Not (Asc(e.KeyChar) = 44) And Not (Asc(e.KeyChar) = 46) Then
+        If Not (IsNumeric(e.KeyChar)) And Not (Asc(e.KeyChar) = Keys.Back) And Not (Asc(e.KeyChar) = Keys.Cancel) And Not (Asc(e.KeyChar) = Keys.Enter) And Not (Asc(e.KeyChar) = 44) And Not (Asc(e.KeyChar) = 46) Then
             e.Handled = True
         End If
 
